@@ -46,11 +46,18 @@ Public Class PortalStore
     End Property
 
     ''' <summary>
+    ''' The filter expression that keeps one user's rows of a table.
+    ''' </summary>
+    Public Shared Function UserFilter(userId As String) As String
+        Return "UserID = '" & userId.Replace("'", "''") & "'"
+    End Function
+
+    ''' <summary>
     ''' The user's settings row; a user with none gets a new row of defaults, stored on the next Save.
     ''' </summary>
     Public Function GetUser(userId As String) As DataRow
         Dim users As DataTable = Data.Tables("Users")
-        Dim rows As DataRow() = users.Select("UserID = '" & userId.Replace("'", "''") & "'")
+        Dim rows As DataRow() = users.Select(UserFilter(userId))
         If rows.Length > 0 Then Return rows(0)
         Dim row As DataRow = users.NewRow()
         row("UserID") = userId

@@ -132,8 +132,14 @@ Public Class admin_passwordresetportal_users_edit
         Return New DomainDirectory(Server.MapPath(WebConfigurationManager.AppSettings("DirectoryFile")))
     End Function
 
+    Private requestStore As PortalStore
+
+    ''' <summary>
+    ''' The portal's store, read from its file once a request and shared by the handlers and the grid.
+    ''' </summary>
     Private Function OpenStore() As PortalStore
-        Return New PortalStore(Server.MapPath(WebConfigurationManager.AppSettings("PortalStoreFile")))
+        If requestStore Is Nothing Then requestStore = New PortalStore(Server.MapPath(WebConfigurationManager.AppSettings("PortalStoreFile")))
+        Return requestStore
     End Function
 
     ''' <summary>
@@ -367,7 +373,7 @@ Public Class admin_passwordresetportal_users_edit
     ''' The user's audit rows, newest first, with the columns the grid names.
     ''' </summary>
     Private Sub RadGrid2_NeedDataSource(sender As Object, e As EventArgs) Handles RadGrid2.NeedDataSource
-        Dim view As New DataView(OpenStore().Audit, "UserID = '" & SelectedUserID.Replace("'", "''") & "'", "AuditDate DESC", DataViewRowState.CurrentRows)
+        Dim view As New DataView(OpenStore().Audit, PortalStore.UserFilter(SelectedUserID), "AuditDate DESC", DataViewRowState.CurrentRows)
         RadGrid2.DataSource = view.ToTable(False, "AuditDate", "Activity", "Description")
     End Sub
 End Class
