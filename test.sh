@@ -6,4 +6,4 @@ cd "$(dirname "$0")"
 dotnet build src/App.vbproj -nologo -v q
 dotnet build tests/Tests.vbproj -nologo -v q
 exec mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-    tests/bin/Debug/net48/Tests.dll -parallel none -noshadow "$@"
+    tests/bin/Debug/net48/Tests.dll -parallel none -noshadow -noappdomain "$@"

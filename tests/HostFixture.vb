@@ -7,7 +7,7 @@ Public Class HostFixture
 
     Public ReadOnly Scratch As String = Path.Combine(Path.GetTempPath(), "security-tests-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly PageUrl As String
-    Private ReadOnly root As String = AppDomain.CurrentDomain.BaseDirectory
+    Private ReadOnly root As String = Path.GetDirectoryName(GetType(HostFixture).Assembly.Location)
     Private ReadOnly host As Process
 
     Public Sub New()
