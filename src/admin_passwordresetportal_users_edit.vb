@@ -254,7 +254,7 @@ Public Class admin_passwordresetportal_users_edit
         Dim account As DirectoryAccount = directory.FindAccount(SelectedUserID)
         If account Is Nothing Then Return
         Dim reason As String = ResetReasons.SelectedValue
-        If Password.Text <> "" Then
+        If Password.Text <> "" OrElse ConfirmPassword.Text <> "" Then
             If Password.Text <> ConfirmPassword.Text Then
                 Alert("The new password and its confirmation do not match.")
                 Return

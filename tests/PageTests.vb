@@ -96,12 +96,13 @@ Public Class PageTests
     End Sub
 
     <Theory>
-    <InlineData("Other-Secret1", "Forgotten password", "do not match")>
-    <InlineData("N3w-Secret!", "", "select a reason")>
-    <InlineData("N3w-Secret!", "Other", "specify the other reason")>
-    Public Sub RefusesAResetThatFailsItsChecksAndChangesNothing(confirmation As String, reason As String, message As String)
+    <InlineData("N3w-Secret!", "Other-Secret1", "Forgotten password", "do not match")>
+    <InlineData("", "N3w-Secret!", "Forgotten password", "do not match")>
+    <InlineData("N3w-Secret!", "N3w-Secret!", "", "select a reason")>
+    <InlineData("N3w-Secret!", "N3w-Secret!", "Other", "specify the other reason")>
+    Public Sub RefusesAResetThatFailsItsChecksAndChangesNothing(password As String, confirmation As String, reason As String, message As String)
         Dim before As String = File.ReadAllText(host.DataFile("directory.xml"))
-        Dim page As WebPage = Open("jsmith").Post("SaveButton", "", "Password", "N3w-Secret!", "ConfirmPassword", confirmation,
+        Dim page As WebPage = Open("jsmith").Post("SaveButton", "", "Password", password, "ConfirmPassword", confirmation,
                                                   "ResetReasons", reason, "UnlockAccountCheckbox", "on", "RADIUSUserName", "changed")
         Assert.Matches("alert\('[^']*" & message, page.Html)
         Assert.Equal(before, File.ReadAllText(host.DataFile("directory.xml")))
