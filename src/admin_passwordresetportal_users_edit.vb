@@ -352,15 +352,15 @@ Public Class admin_passwordresetportal_users_edit
     End Sub
 
     ''' <summary>
-    ''' Adds to the audit the account's lockout and bad-password events that it does not hold yet (the
-    ''' event's date is the key), then shows the audit again.
+    ''' Adds to the audit the account's lockout and bad-password events that it does not hold yet (an
+    ''' event's date, activity and description are its key), then shows the audit again.
     ''' </summary>
     Private Sub QueryEventLogsButton2_Click(sender As Object, e As EventArgs) Handles QueryEventLogsButton2.Click
         Dim events As List(Of SecurityEvent) = OpenDirectory().GetLockoutEvents(SelectedUserID)
         Dim store As PortalStore = OpenStore()
         Dim added As Integer = 0
         For Each found As SecurityEvent In events
-            If store.Audit.Rows.Cast(Of DataRow)().Any(Function(row) row("UserID") = SelectedUserID AndAlso row("AuditDate") = found.EventDate) Then Continue For
+            If store.Audit.Select(PortalStore.UserFilter(SelectedUserID)).Any(Function(row) row("AuditDate") = found.EventDate AndAlso row("Activity") = found.Activity AndAlso row("Description") = found.Description) Then Continue For
             store.AddAudit(found.EventDate, SelectedUserID, found.Activity, found.Description)
             added += 1
         Next

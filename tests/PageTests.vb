@@ -207,7 +207,10 @@ Public Class PageTests
         page = page.Post("RadGrid2", "Page$Next")
         Assert.Equal(5, page.GridRows().Count)
         Assert.Equal("25 events found, 0 new.", page.Post("QueryEventLogsButton2", "").Text("EventLogLabel"))
+        Assert.Equal("25 events found, 0 new.", Open("JSMITH").Post("QueryEventLogsButton2", "").Text("EventLogLabel"))
         Assert.Equal("No lockout or bad password events were found.", Open("pbrown").Post("QueryEventLogsButton2", "").Text("EventLogLabel"))
+        page = Open("pbrown").Post("SaveButton", "", "UnlockAccountCheckbox", "on", "Password", "N3w-Secret!", "ConfirmPassword", "N3w-Secret!", "ResetReasons", "Forgotten password")
+        Assert.Equal("2 events found, 2 new.", page.Post("QueryEventLogsButton2", "").Text("EventLogLabel"))
     End Sub
 
     <Fact>
