@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.HtmlControls
@@ -1247,7 +1246,7 @@ Namespace ASP
             Dim lit As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             ' ToString is called on the Eval result, so every row must supply a non-null Activity.
             ' The text is HTML-encoded because request validation is off for this page.
-            lit.SetDataBoundString(0, Convert.ToString(HttpUtility.HtmlEncode(Me.Eval("Activity").ToString()), CultureInfo.CurrentCulture))
+            lit.SetDataBoundString(0, HttpUtility.HtmlEncode(Me.Eval("Activity").ToString()))
         End Sub
 
         Private Sub BuildActivityTemplate(container As Control)
@@ -1287,7 +1286,7 @@ Namespace ASP
             Dim lit As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             ' The Eval result is passed to HtmlEncode without ToString. A null Description renders
             ' as an empty cell instead of throwing.
-            lit.SetDataBoundString(0, Convert.ToString(HttpUtility.HtmlEncode(Me.Eval("Description")), CultureInfo.CurrentCulture))
+            lit.SetDataBoundString(0, HttpUtility.HtmlEncode(Me.Eval("Description")))
         End Sub
 
         Private Sub BuildDescriptionTemplate(container As Control)
