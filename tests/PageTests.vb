@@ -1,6 +1,6 @@
 ''' <summary>
-''' The jobs of the user edit page, driven over HTTP through the page class of the first commit, in the
-''' host, on fresh copies of the sample data for each test.
+''' What the user edit page does, driven over HTTP through its compiled page class in the host, on fresh
+''' copies of the sample data for each test.
 ''' </summary>
 <Collection("Host")>
 Public Class PageTests
