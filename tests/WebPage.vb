@@ -7,6 +7,10 @@ Public Class WebPage
     Public ReadOnly Html As String
     Public ReadOnly Fields As New NameValueCollection()
 
+    Shared Sub New()
+        ServicePointManager.MaxServicePointIdleTime = Threading.Timeout.Infinite
+    End Sub
+
     Private Sub New(url As String, html As String)
         Me.Url = url
         Me.Html = html
@@ -78,10 +82,10 @@ Public Class WebPage
 
     Private Shared Function Send(url As String, body As String) As WebPage
         Dim request As HttpWebRequest = CType(WebRequest.Create(url), HttpWebRequest)
-        ' Mono leaves a timer pending for each of these timeouts, and exits with status 1 when its timer thread is aborted mid-sort.
+        ' Mono leaves a timer pending for each of these timeouts (and for the shared idle time, set once
+        ' in Shared Sub New), and exits with status 1 when its timer thread is aborted mid-sort.
         request.Timeout = Threading.Timeout.Infinite
         request.ReadWriteTimeout = Threading.Timeout.Infinite
-        ServicePointManager.MaxServicePointIdleTime = Threading.Timeout.Infinite
         If body IsNot Nothing Then
             request.Method = "POST"
             request.ContentType = "application/x-www-form-urlencoded"
